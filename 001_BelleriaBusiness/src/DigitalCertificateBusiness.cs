@@ -1,7 +1,5 @@
-using Belleria.Utilities.Derived;
 using Belleria.Utilities.Entities;
 using Belleria.Utilities.Interfaces;
-using Belleria.Utilities.Primitives;
 using System.Collections.Generic;
 
 namespace Belleria.Business
