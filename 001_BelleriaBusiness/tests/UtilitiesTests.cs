@@ -1,0 +1,36 @@
+using Belleria.Utilities.Entities;
+using System;
+using Xunit;
+
+namespace Belleria.Tests
+{
+    /// <summary>
+    /// Reglas de las entidades de Belleria.Utilities en las que se apoyan los trabajos
+    /// </summary>
+    public class UtilitiesTests
+    {
+        [Fact]
+        public void ElNombreEsElCnHastaLaSiguienteComa()
+        {
+            Assert.Equal("Ana Ruiz", new DigitalCertificate("01", "CN=Ana Ruiz, O=Org, C=ES").Name);
+            Assert.Equal("Ana", new DigitalCertificate("01", "O=Org, CN=Ana").Name);
+            Assert.Equal("cn=ana, O=Org", new DigitalCertificate("01", "cn=ana, O=Org").Name);
+        }
+
+        [Fact]
+        public void SoloElCertificadoDeFicheroEstaGuardado()
+        {
+            Assert.True(new DigitalCertificate("firma.pfx").Stored);
+            Assert.False(new DigitalCertificate("01", "CN=Ana").Stored);
+        }
+
+        [Fact]
+        public void CadaMetadatoSeEstableceUnaVez()
+        {
+            MetaData metaData = new MetaData();
+            metaData.Author = "Ana";
+            Assert.Equal("Ana", metaData.Info["Author"]);
+            Assert.Throws<ArgumentException>(() => metaData.Author = "Luis");
+        }
+    }
+}
