@@ -26,7 +26,7 @@ namespace Belleria.Tests
         public CertificadoEnAlmacen()
         {
             Certificado = new X509Certificate2(Ruta);
-            Process.Start("certmgr", "-importKey -p \"\" My \"" + Ruta + "\"").WaitForExit();
+            Process.Start("certmgr", "-importKey -c -p \"\" My \"" + Ruta + "\"").WaitForExit();
             Almacen(almacen => almacen.Add(Certificado));
         }
 
