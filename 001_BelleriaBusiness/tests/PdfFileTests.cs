@@ -86,8 +86,8 @@ namespace Belleria.Tests
             Assert.True(_pdfFile.Sign(CrearPdf(3), salida, new DigitalCertificate(_almacen.Certificado.SerialNumber, "Ana"),
                 new DigitalSign("Conforme", "ana@example.com", "Madrid", true), metaData, _textBoxDebug, 100, 200, "1, 3", false), _textBoxDebug.Text);
 
-            AcroFields campos = new PdfReader(salida).AcroFields;
-            IList<string> firmas = Verificar(salida);
+            AcroFields campos = Verificar(salida);
+            IList<string> firmas = campos.GetSignatureNames();
             Assert.Equal(new[] { 1f, 3f }, firmas.Select(nombre => campos.GetFieldPositions(nombre)[0]));
             Assert.Equal(new[] { 100f, 200f }, campos.GetFieldPositions(firmas[0]).Skip(1).Take(2));
             Assert.Equal("Conforme", campos.VerifySignature(firmas[0]).Reason);
@@ -102,7 +102,7 @@ namespace Belleria.Tests
             string salida = Path.GetTempFileName();
             Assert.True(_pdfFile.Sign(CrearPdf(2), salida, new DigitalCertificate(_almacen.Ruta),
                 new DigitalSign("Conforme", "ana@example.com", "Madrid", false), new MetaData(), _textBoxDebug, 100, 200, "1,2", false), _textBoxDebug.Text);
-            Assert.Single(Verificar(salida));
+            Assert.Single(Verificar(salida).GetSignatureNames());
         }
 
         [Fact]
@@ -128,7 +128,8 @@ namespace Belleria.Tests
                     string salida = Path.GetTempFileName();
                     Assert.True(_pdfFile.Sign(CrearPdf(1), salida, new DigitalCertificate(_almacen.Ruta),
                         new DigitalSign("Conforme", "", "", false), new MetaData(), _textBoxDebug, 0, 0, "", true), _textBoxDebug.Text);
-                    PdfPkcs7 firma = new PdfReader(salida).AcroFields.VerifySignature(Verificar(salida).Single());
+                    AcroFields campos = Verificar(salida);
+                    PdfPkcs7 firma = campos.VerifySignature(campos.GetSignatureNames().Single());
                     Assert.True(firma.TimeStampDate > DateTime.Now.AddMinutes(-5));
                     Assert.True(firma.VerifyTimestampImprint());
                 }
@@ -163,14 +164,14 @@ namespace Belleria.Tests
         }
 
         /// <summary>
-        /// Comprueba que cada firma del pdf es válida y devuelve sus nombres
+        /// Comprueba que cada firma del pdf es válida y devuelve sus campos
         /// </summary>
-        private static IList<string> Verificar(string ruta)
+        private static AcroFields Verificar(string ruta)
         {
             AcroFields campos = new PdfReader(ruta).AcroFields;
             foreach (string nombre in campos.GetSignatureNames())
                 Assert.True(campos.VerifySignature(nombre).Verify(), nombre);
-            return campos.GetSignatureNames();
+            return campos;
         }
     }
 }

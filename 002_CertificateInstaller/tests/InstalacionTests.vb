@@ -15,6 +15,12 @@ Public Class InstalacionTests
         Dim carpeta As String = AppDomain.CurrentDomain.BaseDirectory
         Dim almacenes As New Dictionary(Of String, StoreName) From {
             {"Raiz", StoreName.Root}, {"Intermedios", StoreName.CertificateAuthority}, {"Otros", StoreName.AddressBook}}
+        Dim esperados As New List(Of Tuple(Of StoreName, X509Certificate2))
+        For Each tipo As String In almacenes.Keys
+            For Each fichero As String In Directory.GetFiles(Path.Combine(carpeta, "Certificados", tipo))
+                esperados.Add(Tuple.Create(almacenes(tipo), New X509Certificate2(fichero)))
+            Next
+        Next
         Try
             Dim inicio As New ProcessStartInfo("mono", """" & Path.Combine(carpeta, "CertificateInstaller.exe") & """")
             inicio.UseShellExecute = False
@@ -22,23 +28,18 @@ Public Class InstalacionTests
             Using programa As Process = Process.Start(inicio)
                 Assert.True(programa.WaitForExit(60000), "El instalador no se ha cerrado solo.")
             End Using
-            For Each tipo As String In almacenes.Keys
-                For Each fichero As String In Directory.GetFiles(Path.Combine(carpeta, "Certificados", tipo))
-                    Dim cert As New X509Certificate2(fichero)
-                    Using almacen As New X509Store(almacenes(tipo), StoreLocation.CurrentUser)
-                        almacen.Open(OpenFlags.ReadOnly)
-                        Assert.True(almacen.Certificates.Contains(cert), fichero & " no está en " & almacenes(tipo).ToString())
-                    End Using
-                Next
+            For Each esperado In esperados
+                Using almacen As New X509Store(esperado.Item1, StoreLocation.CurrentUser)
+                    almacen.Open(OpenFlags.ReadOnly)
+                    Assert.True(almacen.Certificates.Contains(esperado.Item2), esperado.Item2.Subject & " no está en " & esperado.Item1.ToString())
+                End Using
             Next
         Finally
-            For Each tipo As String In almacenes.Keys
-                For Each fichero As String In Directory.GetFiles(Path.Combine(carpeta, "Certificados", tipo))
-                    Using almacen As New X509Store(almacenes(tipo), StoreLocation.CurrentUser)
-                        almacen.Open(OpenFlags.ReadWrite)
-                        almacen.Remove(New X509Certificate2(fichero))
-                    End Using
-                Next
+            For Each esperado In esperados
+                Using almacen As New X509Store(esperado.Item1, StoreLocation.CurrentUser)
+                    almacen.Open(OpenFlags.ReadWrite)
+                    almacen.Remove(esperado.Item2)
+                End Using
             Next
         End Try
     End Sub
