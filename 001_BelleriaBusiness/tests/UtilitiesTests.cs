@@ -1,5 +1,4 @@
 using Belleria.Utilities.Entities;
-using System;
 using Xunit;
 
 namespace Belleria.Tests
@@ -25,12 +24,15 @@ namespace Belleria.Tests
         }
 
         [Fact]
-        public void CadaMetadatoSeEstableceUnaVez()
+        public void CadaMetadatoSePuedeCambiar()
         {
             MetaData metaData = new MetaData();
+            metaData.Info["Title"] = "Leido";
+            metaData.Title = "Firmado";
             metaData.Author = "Ana";
-            Assert.Equal("Ana", metaData.Info["Author"]);
-            Assert.Throws<ArgumentException>(() => metaData.Author = "Luis");
+            metaData.Author = "Luis";
+            Assert.Equal("Firmado", metaData.Info["Title"]);
+            Assert.Equal("Luis", metaData.Info["Author"]);
         }
     }
 }

@@ -38,9 +38,7 @@ namespace Belleria.Utilities.Entities
         {
             // Yields null when the key was never set.
             get { return (string)Info["Author"]; }
-            // Hashtable.Add throws ArgumentException if "Author" is already present, so this
-            // property can be set only once per table; the same holds for every setter below.
-            set { Info.Add("Author", value); }
+            set { Info["Author"] = value; }
         }
 
         /// <summary>
@@ -49,7 +47,7 @@ namespace Belleria.Utilities.Entities
         public string Title
         {
             get { return (string)Info["Title"]; }
-            set { Info.Add("Title", value); }
+            set { Info["Title"] = value; }
         }
 
         /// <summary>
@@ -58,7 +56,7 @@ namespace Belleria.Utilities.Entities
         public string Subject
         {
             get { return (string)Info["Subject"]; }
-            set { Info.Add("Subject", value); }
+            set { Info["Subject"] = value; }
         }
 
         /// <summary>
@@ -67,7 +65,7 @@ namespace Belleria.Utilities.Entities
         public string Keywords
         {
             get { return (string)Info["Keywords"]; }
-            set { Info.Add("Keywords", value); }
+            set { Info["Keywords"] = value; }
         }
         /// <summary>
         /// Propiedad que establece el creator en la tabla de metadatos
@@ -75,7 +73,7 @@ namespace Belleria.Utilities.Entities
         public string Creator
         {
             get { return (string)Info["Creator"]; }
-            set { Info.Add("Creator", value); }
+            set { Info["Creator"] = value; }
         }
 
         /// <summary>
@@ -84,7 +82,7 @@ namespace Belleria.Utilities.Entities
         public string Producer
         {
             get { return (string)Info["Producer"]; }
-            set { Info.Add("Producer", value); }
+            set { Info["Producer"] = value; }
         }
     }
 }
