@@ -14,11 +14,12 @@ Public Class frmVerifCerti
 
     Private Sub instalarCertificados(ByVal tipo As String)
 
-        ' A missing folder throws here, outside the Try, and stops the later folders.
-        Dim certificados() As String = Directory.GetFiles(My.Application.Info.DirectoryPath & "\Certificados\" & tipo & "\")
+        Dim carpeta As String = My.Application.Info.DirectoryPath & "\Certificados\" & tipo & "\"
+        If Not Directory.Exists(carpeta) Then Exit Sub
+        Dim certificados() As String = Directory.GetFiles(carpeta)
 
         For i As Integer = 0 To certificados.Count - 1
-            Dim cert As New X509Certificate2(certificados(i))
+            Dim cert As X509Certificate2
             Dim certStore As X509Store
 
             ' tipo must match one of these three names exactly.
@@ -31,9 +32,10 @@ Public Class frmVerifCerti
                     certStore = New X509Store(StoreName.AddressBook, StoreLocation.CurrentUser)
             End Select
 
-            ' Each file gets its own store open and close, so a failed add shows the message and
-            ' the loop goes on to the next file.
+            ' Each file gets its own store open and close, so a file that fails to load or add shows
+            ' the message and the loop goes on to the next file.
             Try
+                cert = New X509Certificate2(certificados(i))
                 certStore.Open(OpenFlags.ReadWrite)
                 certStore.Add(cert)
             Catch ex As Exception

@@ -8,16 +8,23 @@ Imports Xunit
 Public Class InstalacionTests
 
     ''' <summary>
-    ''' Cada certificado de Certificados\Raiz, Intermedios y Otros acaba en su almacén y el programa se cierra solo
+    ''' Cada certificado de las carpetas de Certificados que haya junto al programa acaba en su almacén, aunque falten
+    ''' las otras carpetas, y el programa se cierra solo
     ''' </summary>
-    <Fact>
-    Public Sub InstalaCadaCertificadoEnSuAlmacenYTermina()
-        Dim carpeta As String = AppDomain.CurrentDomain.BaseDirectory
+    <Theory>
+    <InlineData("Raiz,Intermedios,Otros")>
+    <InlineData("Otros")>
+    Public Sub InstalaCadaCertificadoEnSuAlmacenYTermina(ByVal tipos As String)
+        Dim origen As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim carpeta As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        File.Copy(Path.Combine(origen, "CertificateInstaller.exe"), Path.Combine(carpeta, "CertificateInstaller.exe"))
         Dim almacenes As New Dictionary(Of String, StoreName) From {
             {"Raiz", StoreName.Root}, {"Intermedios", StoreName.CertificateAuthority}, {"Otros", StoreName.AddressBook}}
         Dim esperados As New List(Of Tuple(Of StoreName, X509Certificate2))
-        For Each tipo As String In almacenes.Keys
-            For Each fichero As String In Directory.GetFiles(Path.Combine(carpeta, "Certificados", tipo))
+        For Each tipo As String In tipos.Split(","c)
+            Directory.CreateDirectory(Path.Combine(carpeta, "Certificados", tipo))
+            For Each fichero As String In Directory.GetFiles(Path.Combine(origen, "Certificados", tipo))
+                File.Copy(fichero, Path.Combine(carpeta, "Certificados", tipo, Path.GetFileName(fichero)))
                 esperados.Add(Tuple.Create(almacenes(tipo), New X509Certificate2(fichero)))
             Next
         Next
@@ -41,6 +48,7 @@ Public Class InstalacionTests
                     almacen.Remove(esperado.Item2)
                 End Using
             Next
+            Directory.Delete(carpeta, True)
         End Try
     End Sub
 
